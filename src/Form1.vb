@@ -338,7 +338,7 @@ Public Class Form1
     ''' <summary>
     ''' Adds one VAT line from one four-column block of the row.
     ''' </summary>
-    Private Sub DodajPozycje(ByRef _Dokument_VAT As JK_Bibliotekax_4.JK_Struktury.Dokument_VAT_Class, ByVal _pR As DataRow, ByVal _Flaga_ColID As Integer, ByVal _Stawka_ColID As Integer, ByVal _Netto_ColID As Integer, ByVal _Vat_ColID As Integer, ByVal _ODLICZENIA As Integer, ByVal _RodzajZakupu As Integer)
+    Private Sub DodajPozycje(ByRef _Dokument_VAT As JK_Bibliotekax_4.JK_Struktury.Dokument_VAT_Class, ByVal _pR As DataRow, ByVal _Flaga_ColID As Integer, ByVal _Stawka_ColID As Integer, ByVal _Netto_ColID As Integer, ByVal _Vat_ColID As Integer, ByVal _RodzajZakupu As Integer, ByVal _ODLICZENIA As Integer)
 
         ' Nothing is added when the table has fewer columns than _Vat_ColID, so shorter exports
         ' yield fewer lines.
@@ -408,7 +408,7 @@ Public Class Form1
     ''' registers. It also clears both categories, because their IDs belong to the previous
     ''' database. Nothing happens during startup or for license version 1.
     ''' </summary>
-    Private Sub TSCB_Wielofirmowosc_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub TSCB_Wielofirmowosc_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TSCB_Wielofirmowosc.SelectedIndexChanged
         If _load = True Then Exit Sub
 
         If _Licencja_WersjaNr > 1 Then

@@ -1,0 +1,36 @@
+Public Class Testy_Start
+    <Fact>
+    Sub Okno_startuje_z_rejestrami_i_firma()
+        NaUI(Sub()
+                 Using f = Nowy_Form1()
+                     Assert.Equal({"ZAKUP", "ZAKUP_SRT"}, f.ComboBox_Rejestr_Zakupu.Items.Cast(Of DataRowView).Select(Function(r) r("Gru_Nazwa")))
+                     Assert.Equal({"SPRZEDAŻ", "SPRZ_EXP"}, f.ComboBox_Rejestr_Sprzedazy.Items.Cast(Of DataRowView).Select(Function(r) r("Gru_Nazwa")))
+                     Assert.Equal("[ZAKUP] Rejestr zakupu", f.ComboBox_Rejestr_Zakupu.Text)
+                     Assert.Equal("jk_firma", f.TSCB_Wielofirmowosc.Text)
+                 End Using
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub Zmiana_firmy_bez_licencji_niczego_nie_zmienia()
+        NaUI(Sub()
+                 Using f = Nowy_Form1()
+                     f.ComboBox_Rejestr_Zakupu.SelectedValue = "ZAKUP_SRT"
+                     f.Label_Koszty.Tag = 2
+                     f.Label_Koszty.Text = "[MATERIAŁY] Zakup materiałów"
+                     Dim okno As Form = Nothing
+                     Using Gdy_Okno(Sub(o)
+                                        okno = o
+                                        o.Close()
+                                    End Sub)
+                         f.TSCB_Wielofirmowosc.SelectedIndex = 1
+                         Application.DoEvents()
+                     End Using
+                     Assert.Equal("jk_firma2", f.TSCB_Wielofirmowosc.Text)
+                     Assert.Null(okno)
+                     Assert.Equal("ZAKUP_SRT", f.ComboBox_Rejestr_Zakupu.SelectedValue)
+                     Assert.Equal({"[MATERIAŁY] Zakup materiałów", 2}, {f.Label_Koszty.Text, f.Label_Koszty.Tag})
+                 End Using
+             End Sub)
+    End Sub
+End Class
