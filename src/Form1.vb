@@ -998,8 +998,9 @@ Public Class Form1
             Dim _Nazwa_kolumny_Numer_Dokumentu As String = JK_Rejestry.Rejestr_Odczytaj("Nazwa kolumny z numerem faktury do parowania").ToString.Trim
 
             ' The matching column becomes the table's primary key, so it must exist and hold
-            ' unique, non-empty numbers. Otherwise this assignment throws, the handler stops here
-            ' and Button_Zapisz_XLS_KSeF stays disabled.
+            ' unique, non-empty numbers. Otherwise one of these lines throws, the handler stops
+            ' here and Button_Zapisz_XLS_KSeF stays disabled.
+            If Not _DataTable_KSeF.Columns.Contains(_Nazwa_kolumny_Numer_Dokumentu) Then Throw New ArgumentException("Brak kolumny " & _Nazwa_kolumny_Numer_Dokumentu & " w arkuszu " & _Nazwa_Arkusza)
             _DataTable_KSeF.PrimaryKey = New DataColumn() {_DataTable_KSeF.Columns(_Nazwa_kolumny_Numer_Dokumentu)}
 
             oo()
