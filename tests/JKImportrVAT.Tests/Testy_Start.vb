@@ -1,3 +1,5 @@
+Imports System.IO
+
 Public Class Testy_Start
     <Fact>
     Sub Okno_startuje_z_rejestrami_i_firma()
@@ -9,6 +11,24 @@ Public Class Testy_Start
                      Assert.Equal("jk_firma", f.TSCB_Wielofirmowosc.Text)
                  End Using
              End Sub)
+    End Sub
+
+    <Fact>
+    Sub Bez_bazy_program_pokazuje_blad_i_konczy_sie()
+        Dim katalog = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString)).FullName
+        For Each plik In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
+            File.Copy(plik, Path.Combine(katalog, Path.GetFileName(plik)))
+        Next
+        Dim ustawienia = Path.Combine(katalog, "JKImportrVAT.exe.config")
+        File.WriteAllText(ustawienia, File.ReadAllText(ustawienia).Replace("""jk_firma""", """brak_bazy"""))
+        Using program = Process.Start(New ProcessStartInfo("mono", "JKImportrVAT.exe") With {.WorkingDirectory = katalog, .UseShellExecute = False}),
+              komunikat = Process.Start("xdotool", "search --sync --onlyvisible --name ^B.*d$ key --window %1 Return")
+            Dim pokazany = komunikat.WaitForExit(30000), zakonczony = program.WaitForExit(10000)
+            If Not pokazany Then komunikat.Kill()
+            If Not zakonczony Then program.Kill()
+            Assert.True(pokazany, "Brak komunikatu o błędzie.")
+            Assert.True(zakonczony, "Program się nie zakończył.")
+        End Using
     End Sub
 
     <Fact>
