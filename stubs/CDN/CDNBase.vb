@@ -103,23 +103,26 @@ Namespace CDNBase
 
         Friend Sub Wczytaj(wiersz As DataRow)
             For Each k In Kolumny
-                Dim c = k.Split("="c), sciezka = c(1).Split("."c), o As Object = Me
-                If IsDBNull(wiersz(c(0))) Then Continue For
-                For i = 0 To sciezka.Length - 2
-                    o = If(o Is Nothing, Nothing, CallByName(o, sciezka(i), CallType.Get))
-                Next
-                If o IsNot Nothing Then CallByName(o, sciezka.Last, CallType.Let, wiersz(c(0)))
+                Dim c = k.Split("="c), o = Wlasciciel(c(1))
+                If o IsNot Nothing AndAlso Not IsDBNull(wiersz(c(0))) Then CallByName(o, c(1).Split("."c).Last, CallType.Let, wiersz(c(0)))
             Next
             Stan = Wartosci()
         End Sub
 
+        ''' <summary>The object that holds the last property of the path, Nothing where the path breaks off.</summary>
+        Private Function Wlasciciel(sciezka As String) As Object
+            Dim o As Object = Me, czesci = sciezka.Split("."c)
+            For i = 0 To czesci.Length - 2
+                o = If(o Is Nothing, Nothing, CallByName(o, czesci(i), CallType.Get))
+            Next
+            Return o
+        End Function
+
         Private Function Wartosci() As Dictionary(Of String, Object)
             Dim w As New Dictionary(Of String, Object)
             For Each k In Kolumny
-                Dim c = k.Split("="c), o As Object = Me
-                For Each p In c(1).Split("."c)
-                    o = If(o Is Nothing, Nothing, CallByName(o, p, CallType.Get))
-                Next
+                Dim c = k.Split("="c), o = Wlasciciel(c(1))
+                If o IsNot Nothing Then o = CallByName(o, c(1).Split("."c).Last, CallType.Get)
                 w(c(0)) = If(o Is Nothing OrElse Equals(o, Date.MinValue), DBNull.Value, o)
             Next
             Return w

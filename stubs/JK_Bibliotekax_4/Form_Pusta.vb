@@ -28,9 +28,9 @@ End Class
 Public Class Form_Opcje
     Inherits Panel
 
-    Public ReadOnly Lista As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False}
+    Private ReadOnly Lista As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False}
     Public WithEvents Button_Zapisz As New Button With {.Text = "Zapisz", .Dock = DockStyle.Bottom}
-    Public WithEvents Button_Anuluj As New Button With {.Text = "Anuluj", .Dock = DockStyle.Bottom}
+    Private WithEvents Button_Anuluj As New Button With {.Text = "Anuluj", .Dock = DockStyle.Bottom}
 
     Public Sub New()
         Visible = False

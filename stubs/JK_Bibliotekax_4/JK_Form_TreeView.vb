@@ -9,7 +9,7 @@ Public Class JK_Form_TreeView
     Public me_Text_Tylko_Nazwa_Aplikacji As Boolean
     Private ReadOnly Label_Opis As New Label With {.Dock = DockStyle.Top, .Visible = False}
     Public WithEvents Button_OK As New Button With {.Text = "OK", .Dock = DockStyle.Bottom}
-    Public ReadOnly Button_Anuluj As New Button With {.Text = "Anuluj", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.Cancel}
+    Private ReadOnly Button_Anuluj As New Button With {.Text = "Anuluj", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.Cancel}
 
     Public Class Wynik_Class
         Public _ID As String = ""
