@@ -6,7 +6,6 @@ Namespace My.Resources
     Friend Module Resources
 
         Private resourceMan As Global.System.Resources.ResourceManager
-        Private resourceCulture As Global.System.Globalization.CultureInfo
 
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
@@ -19,25 +18,25 @@ Namespace My.Resources
 
         Friend ReadOnly Property STOPY_16x16() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("STOPY_16x16", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("STOPY_16x16"), Global.System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property META_ZIELONA_16x16() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("META_ZIELONA_16x16", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("META_ZIELONA_16x16"), Global.System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property META_CZERWONA_16x16() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("META_CZERWONA_16x16", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("META_CZERWONA_16x16"), Global.System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property Puste_16x16() As Global.System.Drawing.Bitmap
             Get
-                Return CType(ResourceManager.GetObject("Puste_16x16", resourceCulture), Global.System.Drawing.Bitmap)
+                Return CType(ResourceManager.GetObject("Puste_16x16"), Global.System.Drawing.Bitmap)
             End Get
         End Property
 
