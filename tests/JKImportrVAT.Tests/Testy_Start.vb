@@ -32,6 +32,22 @@ Public Class Testy_Start
     End Sub
 
     <Fact>
+    Sub Blad_w_obsludze_przycisku_pokazuje_komunikat_a_program_dziala_dalej()
+        NaUI(Sub() Nowy_Form1().Dispose())
+        Dim arkusz = Arkusz_XLSX("Faktury KSeF", {"Nr", "Numer KSeF"}, {"FV/1", "K1"})
+        Using program = Process.Start(New ProcessStartInfo("mono", "JKImportrVAT.exe") With {.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False}),
+              komunikat = Process.Start("xdotool", "search --sync --onlyvisible --name ""^Otw.*XLS KSeF$"" sleep 1 mousemove --window %1 10 10 click 1 " &
+                                        "search --sync --onlyvisible --name ^Open$ sleep 1 type --args 1 """ & arkusz & """ key Return " &
+                                        "search --sync --onlyvisible --name ^B.*d$ key --window %1 Return")
+            Dim pokazany = komunikat.WaitForExit(30000), zakonczony = program.WaitForExit(3000)
+            If Not pokazany Then komunikat.Kill()
+            If Not zakonczony Then program.Kill()
+            Assert.True(pokazany, "Brak komunikatu o błędzie.")
+            Assert.False(zakonczony, "Program się zakończył.")
+        End Using
+    End Sub
+
+    <Fact>
     Sub Zmiana_firmy_bez_licencji_niczego_nie_zmienia()
         NaUI(Sub()
                  Using f = Nowy_Form1()
