@@ -144,6 +144,20 @@ Friend Module Pomocnik
         Return Module_Form_Status.Form_Status_Formatka.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
     End Function
 
+    ''' <summary>
+    ''' Starts the program from katalog and xdotool with its commands; waits up to 30 s for xdotool,
+    ''' then up to czekaj ms for the program, ending what still runs. True for each that ended.
+    ''' </summary>
+    Function Program_z_xdotool(katalog As String, polecenia As String, czekaj As Integer) As (xdotool As Boolean, program As Boolean)
+        Using program = Process.Start(New ProcessStartInfo("mono", "JKImportrVAT.exe") With {.WorkingDirectory = katalog, .UseShellExecute = False}),
+              xdotool = Process.Start("xdotool", polecenia)
+            Dim wynik = (xdotool:=xdotool.WaitForExit(30000), program:=program.WaitForExit(czekaj))
+            If Not wynik.xdotool Then xdotool.Kill()
+            If Not wynik.program Then program.Kill()
+            Return wynik
+        End Using
+    End Function
+
     ''' <summary>A private field of Form1.</summary>
     Function Pole(f As Form1, nazwa As String) As Object
         Return GetType(Form1).GetField(nazwa, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)

@@ -21,30 +21,21 @@ Public Class Testy_Start
         Next
         Dim ustawienia = Path.Combine(katalog, "JKImportrVAT.exe.config")
         File.WriteAllText(ustawienia, File.ReadAllText(ustawienia).Replace("""jk_firma""", """brak_bazy"""))
-        Using program = Process.Start(New ProcessStartInfo("mono", "JKImportrVAT.exe") With {.WorkingDirectory = katalog, .UseShellExecute = False}),
-              komunikat = Process.Start("xdotool", "search --sync --onlyvisible --name ^B.*d$ key --window %1 Return")
-            Dim pokazany = komunikat.WaitForExit(30000), zakonczony = program.WaitForExit(10000)
-            If Not pokazany Then komunikat.Kill()
-            If Not zakonczony Then program.Kill()
-            Assert.True(pokazany, "Brak komunikatu o błędzie.")
-            Assert.True(zakonczony, "Program się nie zakończył.")
-        End Using
+        Dim wynik = Program_z_xdotool(katalog, "search --sync --onlyvisible --name ^B.*d$ key --window %1 Return", 10000)
+        Assert.True(wynik.xdotool, "Brak komunikatu o błędzie.")
+        Assert.True(wynik.program, "Program się nie zakończył.")
     End Sub
 
     <Fact>
     Sub Blad_w_obsludze_przycisku_pokazuje_komunikat_a_program_dziala_dalej()
         NaUI(Sub() Nowy_Form1().Dispose())
         Dim arkusz = Arkusz_XLSX("Faktury KSeF", {"Nr", "Numer KSeF"}, {"FV/1", "K1"})
-        Using program = Process.Start(New ProcessStartInfo("mono", "JKImportrVAT.exe") With {.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False}),
-              komunikat = Process.Start("xdotool", "search --sync --onlyvisible --name ""^Otw.*XLS KSeF$"" sleep 1 mousemove --window %1 10 10 click 1 " &
-                                        "search --sync --onlyvisible --name ^Open$ sleep 1 type --args 1 """ & arkusz & """ key Return " &
-                                        "search --sync --onlyvisible --name ^B.*d$ key --window %1 Return")
-            Dim pokazany = komunikat.WaitForExit(30000), zakonczony = program.WaitForExit(3000)
-            If Not pokazany Then komunikat.Kill()
-            If Not zakonczony Then program.Kill()
-            Assert.True(pokazany, "Brak komunikatu o błędzie.")
-            Assert.False(zakonczony, "Program się zakończył.")
-        End Using
+        Dim wynik = Program_z_xdotool(AppDomain.CurrentDomain.BaseDirectory,
+                                      "search --sync --onlyvisible --name ""^Otw.*XLS KSeF$"" sleep 1 mousemove --window %1 10 10 click 1 " &
+                                      "search --sync --onlyvisible --name ^Open$ sleep 1 type --args 1 """ & arkusz & """ key Return " &
+                                      "search --sync --onlyvisible --name ^B.*d$ key --window %1 Return", 3000)
+        Assert.True(wynik.xdotool, "Brak komunikatu o błędzie.")
+        Assert.False(wynik.program, "Program się zakończył.")
     End Sub
 
     <Fact>
