@@ -786,7 +786,9 @@ Public Class Form1
                 _Kontrahent_KNT.Finalny = 0
             Else
                 ' With an invalid NIP, a new record is added only when a code exists and the
-                ' code-as-acronym setting is on; the acronym is then the code.
+                ' code-as-acronym setting is on; the acronym is then the code. Otherwise the
+                ' document gets !NIEOKREŚLONY!, which stays unchanged in the database.
+                If Podmiot.Kod.Trim = "" Or _Uzyj_Kodu_Jako_Akronimu = False Then Return Uzyj_KNT_Nieokreslony_New(_Kontrahent_KNT, Podmiot)
                 If Podmiot.Kod.Trim <> "" Then
                     If _Uzyj_Kodu_Jako_Akronimu = True Then
                         _Kontrahent_KNT = Podmioty.addNew

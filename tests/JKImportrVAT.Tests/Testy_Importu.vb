@@ -33,14 +33,17 @@ Public Class Testy_Importu
     End Sub
 
     <Fact>
-    Sub Bledny_NIP_z_kodem_daje_kontrahenta_o_akronimie_kodu()
+    Sub Bledny_NIP_z_kodem_daje_kontrahenta_o_akronimie_kodu_a_bez_kodu_nieokreslonego()
         NaUI(Sub()
                  Using f = Nowy_Form1()
-                     Wczytaj_rVAT(f, Eksport({"12=KOD1", "18=1234567890"}))
+                     Wczytaj_rVAT(f, Eksport({"12=KOD1", "18=1234567890"}, {"5=FV/2", "18=1234567899"}))
                      f.Button_Zapisz.PerformClick()
                      Dim n = Wpisy()
-                     Assert.Equal({"KOD1", "1234567890", 1}, {n.Single()("knt_kod"), n(0)("knt_nip"), n(0)("knt_finalny")})
+                     Assert.Equal(2, n.Length)
+                     Assert.Equal({"KOD1", "1234567890", 1}, {n(0)("knt_kod"), n(0)("knt_nip"), n(0)("knt_finalny")})
                      Assert.Contains("Błędny NIP: 1234567890 !", Status())
+                     Assert.Equal({"!NIEOKREŚLONY!", "1234567899", DBNull.Value}, {n(1)("knt_kod"), n(1)("van_nipe"), n(1)("knt_finalny")})
+                     Assert.Equal("!NIEOKREŚLONY!", Sql("SELECT Knt_Nazwa1 FROM cdn.Kontrahenci WHERE Knt_KntID = 1").Rows(0)(0))
                  End Using
              End Sub)
     End Sub
