@@ -927,13 +927,18 @@ Public Class Form1
 
         ' Inactive categories are left out. Rows come sorted by Kat_KatID, and a child node finds
         ' its parent through the parent's key, so each parent must be added before its children.
+        ' A category whose parent is not in the tree, e.g. an inactive one, is shown at the top.
         Dim tDataTable As DataTable = Tabela_Select("Kat_KatID, Kat_ParentID,  '[' + Kat_KodSzczegol + '] ' + Kat_Opis as opis", "CDN.Kategorie", "(Kat_Typ = 1) AND (Kat_Nieaktywny <> 1)", "Kat_KatID, Kat_ParentID")
         For Each _pR As DataRow In tDataTable.Rows
             If IsDBNull(_pR("Kat_ParentID")) Then
                 _Form.TreeView1.Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
             Else
                 Dim _temp = _Form.TreeView1.Nodes.Find(_pR("Kat_ParentID"), True)
-                _temp(0).Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
+                If _temp.Length = 0 Then
+                    _Form.TreeView1.Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
+                Else
+                    _temp(0).Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
+                End If
             End If
         Next
 
@@ -962,7 +967,11 @@ Public Class Form1
                 _Form.TreeView1.Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
             Else
                 Dim _temp = _Form.TreeView1.Nodes.Find(_pR("Kat_ParentID"), True)
-                _temp(0).Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
+                If _temp.Length = 0 Then
+                    _Form.TreeView1.Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
+                Else
+                    _temp(0).Nodes.Add(_pR("Kat_KatID"), _pR("opis"))
+                End If
             End If
         Next
 

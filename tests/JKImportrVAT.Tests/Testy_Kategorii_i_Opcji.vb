@@ -45,16 +45,24 @@ Public Class Testy_Kategorii_i_Opcji
 
     <Fact>
     Sub Kategoria_przychodow_trafia_na_wpis_sprzedazy()
-        NaUI(Sub()
-                 Using f = Nowy_Form1()
-                     Wybierz_Kategorie("6")
-                     f.Button_Kat_Przychody.PerformClick()
-                     Assert.Equal("[TOWARY] Sprzedaż towarów", f.Label_Przychody.Text)
-                     Wczytaj_rVAT(f, Eksport({"7=2"}))
-                     f.Button_Zapisz.PerformClick()
-                     Assert.Equal({"FV/1", 6, 6}, Kategorie().Single().ItemArray)
-                 End Using
-             End Sub)
+        ' An active category under an inactive one stands at the top of the tree.
+        Sql("INSERT INTO cdn.Kategorie VALUES (7, NULL, 'DAWNE', 'Dawne przychody', 2, 1), (8, 7, 'USŁUGI', 'Sprzedaż usług', 2, 0)")
+        Try
+            NaUI(Sub()
+                     Using f = Nowy_Form1()
+                         Dim korzenie As String() = Nothing
+                         Wybierz_Kategorie("6", Sub(t) korzenie = t.Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToArray())
+                         f.Button_Kat_Przychody.PerformClick()
+                         Assert.Equal({"5", "8"}, korzenie)
+                         Assert.Equal("[TOWARY] Sprzedaż towarów", f.Label_Przychody.Text)
+                         Wczytaj_rVAT(f, Eksport({"7=2"}))
+                         f.Button_Zapisz.PerformClick()
+                         Assert.Equal({"FV/1", 6, 6}, Kategorie().Single().ItemArray)
+                     End Using
+                 End Sub)
+        Finally
+            Sql("DELETE FROM cdn.Kategorie WHERE Kat_KatID IN (7, 8)")
+        End Try
     End Sub
 
     <Fact>
