@@ -614,7 +614,7 @@ Public Class Form1
                             Dim _Filtr As String = ""
                             ' The document number as imported from the rVAT file is compared with
                             ' the sheet column, after any zero stripping done above.
-                            _Filtr &= "[" & _Nazwa_kolumny_Numer_Dokumentu & "] = '" & _VAT.Dokument & "' "
+                            _Filtr &= "[" & _Nazwa_kolumny_Numer_Dokumentu & "] = '" & Replace(_VAT.Dokument, "'", "''") & "' "
 
                             ' When the NIP column is configured (anything but "BRAK"), the
                             ' counterparty NIP must match too: the seller's for purchases (Typ 1),
