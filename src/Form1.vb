@@ -759,18 +759,18 @@ Public Class Form1
             ' replaced by a new record wherever addNew is called.
             _Kontrahent_KNT = Podmioty.Item(" Knt_KntID = 1 ")
 
-            Dim r As Boolean = True
+            Dim _Czy_NIP_Poprawny As Boolean = True
 
             ' Validation runs only when the company setting read in Form1_Load enabled it.
             If sprawdzanie_NIP = True Then
                 ' A result of 0 marks the NIP as invalid.
                 If _Kontrahent_KNT.NumerNIP.SprawdzNIP(Podmiot.Nip_Kraj, Podmiot.Nip) = 0 Then
                     Module_Form_Status.Form_Status_Dodaj_Opis("#PBłędny NIP: " & Podmiot.Nip_Pelny() & " !|Akronimem kontrahenta będzie: " & IIf(_Uzyj_Kodu_Jako_Akronimu = True, IIf(Podmiot.Kod.Trim <> "", Podmiot.Kod.Trim, "!NIEOKREŚLONY!"), "!NIEOKREŚLONY!"))
-                    r = False
+                    _Czy_NIP_Poprawny = False
                 End If
             End If
 
-            If r = True Then
+            If _Czy_NIP_Poprawny = True Then
                 _Kontrahent_KNT = Podmioty.addNew
 
                 ' The acronym is the NIP with a country prefix for foreign contractors, e.g. "DE"
