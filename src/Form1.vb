@@ -77,7 +77,7 @@ Public Class Form1
         ' A missing row keeps the default True.
         Dim tDataTable As DataTable = Tabela_Select("Fir_Wartosc", "cdn.Firma", "fir_numer=1494")
         If tDataTable.Rows.Count > 0 Then
-            sprawdzanie_NIP = IIf(tDataTable.Rows(0)("Fir_Wartosc") = "1", True, False)
+            sprawdzanie_NIP = tDataTable.Rows(0)("Fir_Wartosc") = "1"
         End If
 
         ' Only "TAK", after trimming and in any case, turns the option on.
