@@ -121,7 +121,6 @@ Public Class Form1
                     ' Windows-1250 is used both for reading the export and for the temp copy, so
                     ' Polish characters survive the copy.
                     Dim _Encoding As System.Text.Encoding = System.Text.Encoding.GetEncoding("Windows-1250")
-                    Dim Czy_JEST_NIP_EU_W_NETTO As Boolean = False
 
                     Dim oFile As System.IO.StreamReader = New System.IO.StreamReader(OpenFileDialog1.FileName, _Encoding)
 
