@@ -280,10 +280,10 @@ Public Class Form1
                             _Dokument_VAT.Waluta = "PLN"
 
                             'Dodajemy pozycje
-                            DodajPozycje(_Dokument_VAT, _pR, 60, 61, 62, 63, _RodzajZakupu, _ODLICZENIA)
                             ' Lines come from eighteen four-column blocks, 60–63 through 128–131,
                             ' each holding flag, rate, net and VAT. Blocks beyond the table's
                             ' width or with a net of "0" add nothing.
+                            DodajPozycje(_Dokument_VAT, _pR, 60, 61, 62, 63, _RodzajZakupu, _ODLICZENIA)
                             DodajPozycje(_Dokument_VAT, _pR, 64, 65, 66, 67, _RodzajZakupu, _ODLICZENIA)
                             DodajPozycje(_Dokument_VAT, _pR, 68, 69, 70, 71, _RodzajZakupu, _ODLICZENIA)
                             DodajPozycje(_Dokument_VAT, _pR, 72, 73, 74, 75, _RodzajZakupu, _ODLICZENIA)
