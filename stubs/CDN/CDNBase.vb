@@ -42,12 +42,13 @@ Namespace CDNBase
         Friend Login As Login
         Friend ReadOnly Obiekty As New List(Of Rekord)
 
+        Private Shared ReadOnly Typy As New Dictionary(Of String, Type) From {
+            {"CDN.Kontrahenci", GetType(CDNHeal.Kontrahent)}, {"CDN.RejestryVat", GetType(CDNRVAT.VAT)},
+            {"CDN.Kategorie", GetType(CDNHeal.Kategoria)}, {"CDN.FormyPlatnosci", GetType(CDNHeal.FormaPlatnosci)},
+            {"CDN.Waluty", GetType(CDNHeal.Waluta)}}
+
         Public Function CreateObject(Nazwa As String) As Kolekcja
-            Dim typy As New Dictionary(Of String, Type) From {
-                {"CDN.Kontrahenci", GetType(CDNHeal.Kontrahent)}, {"CDN.RejestryVat", GetType(CDNRVAT.VAT)},
-                {"CDN.Kategorie", GetType(CDNHeal.Kategoria)}, {"CDN.FormyPlatnosci", GetType(CDNHeal.FormaPlatnosci)},
-                {"CDN.Waluty", GetType(CDNHeal.Waluta)}}
-            Return New Kolekcja With {.Sesja = Me, .Typ = typy(Nazwa)}
+            Return New Kolekcja With {.Sesja = Me, .Typ = Typy(Nazwa)}
         End Function
 
         Public Sub Save()
